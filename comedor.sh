@@ -5,7 +5,7 @@
 #   bash comedor.sh probar     levanta lo mismo, compila y corre las pruebas
 set -euo pipefail
 raiz=$(cd "$(dirname "$0")" && pwd)
-paquetes="mono-runtime libmono-system-windows-forms4.0-cil libmono-system-data4.0-cil xvfb openbox
+paquetes="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-system-data4.0-cil xvfb openbox
   x11-utils xdotool postgresql unixodbc odbc-postgresql cups printer-driver-cups-pdf poppler-utils"
 
 instalar() {

@@ -1577,7 +1577,7 @@ sigo3:
 
                     odr = ocmd.ExecuteReader()
                     Do While odr.Read()
-                        menu = mGeneral.fBuscarMenu(odr("id_menu"), oCNX)
+                        menu = mGeneral.fBuscarMenuID(odr("id_menu"), oCNX)
                         lvCarta.Items.Add(odr("hora_desde") & " a " & odr("hora_hasta") & " - " & odr("id_menu") & " - " & menu.descripcion)
                     Loop
                     'FIN CARTA A LA IZQ

@@ -253,7 +253,7 @@ Module mGeneral
 
                 ' With several rows for the company, the values of the last one are kept.
                 While rdLector.Read
-                    oParametrosComedor.CorteDia = rdLector("corte_dia")
+                    Result.CorteDia = rdLector("corte_dia")
                     ' Any value other than "S" counts as off. Only control_menus_consumo is
                     ' checked for NULL.
                     If rdLector("control_inhibicion_persona") = "S" Then
