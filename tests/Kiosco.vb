@@ -165,16 +165,22 @@ Public Class Kiosco
         Return oCondicion()
     End Function
 
-    Public Shared Sub pInvocar(ByVal oObjeto As Object, ByVal sMetodo As String, ByVal ParamArray aArgumentos() As Object)
-        pEnUI(Sub() oObjeto.GetType().GetMethod(sMetodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or
-                                                 Reflection.BindingFlags.Instance).Invoke(oObjeto, aArgumentos))
+    ''' <summary>
+    ''' Llama a un manejador de eventos privado del formulario, en el hilo de ventanas: las
+    ''' instancias por defecto de My.Forms son propias de cada hilo.
+    ''' </summary>
+    Public Shared Sub pEvento(ByVal oFormulario As Func(Of Form), ByVal sMetodo As String, ByVal e As EventArgs)
+        pEnUI(Sub()
+                  Dim oForm As Form = oFormulario()
+                  oForm.GetType().GetMethod(sMetodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm, {oForm, e})
+              End Sub)
     End Sub
 
     ''' <summary>
     ''' Una tecla en formPrincipal, que la recibe en su KeyDown (KeyPreview).
     ''' </summary>
     Public Shared Sub pTecla(ByVal eTecla As Keys)
-        pInvocar(fPrincipal, "formPrincipal_KeyDown", fPrincipal, New KeyEventArgs(eTecla))
+        pEvento(Function() fPrincipal, "formPrincipal_KeyDown", New KeyEventArgs(eTecla))
     End Sub
 
     Public Shared Sub pTarjeta(ByVal sTarjeta As String)
