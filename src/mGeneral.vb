@@ -1083,8 +1083,8 @@ buscarLocal:
                 ' Every line for this person in the pending file is counted, whatever day it was
                 ' recorded on. fSincronizarDatos deletes the file after uploading it. Without the
                 ' file, UltimoConsumo and Consumidos keep their initial values.
-                If IO.File.Exists(My.Application.Info.DirectoryPath & "\consumos.txt") Then
-                    Dim SR As New IO.StreamReader(My.Application.Info.DirectoryPath & "\consumos.txt")
+                If IO.File.Exists(My.Application.Info.DirectoryPath & "\Consumos.txt") Then
+                    Dim SR As New IO.StreamReader(My.Application.Info.DirectoryPath & "\Consumos.txt")
                     While Not SR.EndOfStream
                         my_key_array = SR.ReadLine().Split(";")
                         If result.idPersona = my_key_array(0) Then
