@@ -102,11 +102,24 @@ Namespace Global.AxZKFPEngXControl
             sTemplate = IO.File.ReadAllText(aArchivos(0)).Trim()
             IO.File.Delete(aArchivos(0))
 
-            RaiseEvent OnFingerTouching(Me, EventArgs.Empty)
-            RaiseEvent OnImageReceived(Me, New IZKFPEngXEvents_OnImageReceivedEvent)
-            RaiseEvent OnCapture(Me, New IZKFPEngXEvents_OnCaptureEvent(sTemplate <> ""))
-            RaiseEvent OnFingerLeaving(Me, EventArgs.Empty)
+            pLanzar(Sub() RaiseEvent OnFingerTouching(Me, EventArgs.Empty))
+            pLanzar(Sub() RaiseEvent OnImageReceived(Me, New IZKFPEngXEvents_OnImageReceivedEvent))
+            pLanzar(Sub() RaiseEvent OnCapture(Me, New IZKFPEngXEvents_OnCaptureEvent(sTemplate <> "")))
+            pLanzar(Sub() RaiseEvent OnFingerLeaving(Me, EventArgs.Empty))
             If bCapturando Then oVigia.Start()
+        End Sub
+
+        ''' <summary>
+        ''' Como en un control ActiveX, el error de un manejador de eventos vuelve al control, que lo
+        ''' descarta y sigue con la captura; aqui se informa en la salida de errores. (En Linux de 64
+        ''' bits el hdc que OnImageReceived pasa a Integer no cabe en 32 bits.)
+        ''' </summary>
+        Private Sub pLanzar(ByVal oEvento As Action)
+            Try
+                oEvento()
+            Catch ex As Exception
+                Console.Error.WriteLine("AxZKFPEngX: error en un manejador de eventos: " & ex.Message)
+            End Try
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
