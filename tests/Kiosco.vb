@@ -183,6 +183,11 @@ Public Class Kiosco
         pEvento(Function() fPrincipal, "formPrincipal_KeyDown", New KeyEventArgs(eTecla))
     End Sub
 
+    Public Shared Sub pReiniciar()
+        pEvento(Function() fPrincipal, "formPrincipal_Load", EventArgs.Empty)
+        pEvento(Function() fPrincipal, "formPrincipal_Activated", EventArgs.Empty)
+    End Sub
+
     Public Shared Sub pTarjeta(ByVal sTarjeta As String)
         pEnUI(Sub() fPrincipal.txtTarjeta.Text = sTarjeta)
         pTecla(Keys.Enter)

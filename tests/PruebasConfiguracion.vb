@@ -10,11 +10,6 @@ Public Class PruebasConfiguracion
         End Get
     End Property
 
-    Private Shared Sub pReiniciar()
-        pEvento(Function() fPrincipal, "formPrincipal_Load", EventArgs.Empty)
-        pEvento(Function() fPrincipal, "formPrincipal_Activated", EventArgs.Empty)
-    End Sub
-
     <Fact>
     Public Sub pGrabaYCierraConOtroReloj()
         pPreparar("")
