@@ -41,8 +41,21 @@ Namespace Global.DevComponents.DotNetBar.Controls
         Public Property DisabledForeColor As System.Drawing.Color
     End Class
 
+    ''' <summary>
+    ''' Los formularios lo dejan en DrawMode OwnerDrawFixed: el control dibuja sus items.
+    ''' </summary>
     Public Class ComboBoxEx
         Inherits System.Windows.Forms.ComboBox
+
+        Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
+            e.DrawBackground()
+            If e.Index >= 0 Then
+                System.Windows.Forms.TextRenderer.DrawText(e.Graphics, GetItemText(Items(e.Index)), e.Font, e.Bounds, e.ForeColor,
+                                                           System.Windows.Forms.TextFormatFlags.Left Or System.Windows.Forms.TextFormatFlags.VerticalCenter)
+            End If
+            e.DrawFocusRectangle()
+            MyBase.OnDrawItem(e)
+        End Sub
     End Class
 
 End Namespace
