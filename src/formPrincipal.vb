@@ -1881,11 +1881,15 @@ sigo3:
         Dim bS1 As Long = 1
         Dim bS2 As Long = 1
 
-        Dim a As Long = Me.lblImage.CreateGraphics().GetHdc()
+        Dim oGrafico As Graphics = Me.lblImage.CreateGraphics()
+        Dim a As Long = oGrafico.GetHdc()
 
-        ' Draws the received image into lblImage through a device context, then re-arms the reader
-        ' for the next finger.
-        disURU.PrintImageEllipseAt(CInt(a), CInt(bS1), CInt(bS2), 168, 210, Color.White.ToKnownColor)
+        ' Draws the received image into lblImage through a device context, releases it (a Graphics
+        ' whose hdc is still taken cannot be finalized), then re-arms the reader for the next finger.
+        ' The hdc is passed whole: on a 64-bit runtime it does not fit in 32 bits.
+        disURU.PrintImageEllipseAt(a, CInt(bS1), CInt(bS2), 168, 210, Color.White.ToKnownColor)
+        oGrafico.ReleaseHdc()
+        oGrafico.Dispose()
         disURU.BeginCapture()
 
     End Sub

@@ -88,7 +88,7 @@ Namespace Global.AxZKFPEngXControl
         ''' <summary>
         ''' El sustituto no tiene imagen que dibujar.
         ''' </summary>
-        Public Sub PrintImageEllipseAt(ByVal hdc As Integer, ByVal x As Integer, ByVal y As Integer, ByVal ancho As Integer, ByVal alto As Integer, ByVal colorFondo As Integer)
+        Public Sub PrintImageEllipseAt(ByVal hdc As Long, ByVal x As Integer, ByVal y As Integer, ByVal ancho As Integer, ByVal alto As Integer, ByVal colorFondo As Integer)
         End Sub
 
         Private Sub oVigia_Tick(sender As Object, e As EventArgs) Handles oVigia.Tick
@@ -102,24 +102,11 @@ Namespace Global.AxZKFPEngXControl
             sTemplate = IO.File.ReadAllText(aArchivos(0)).Trim()
             IO.File.Delete(aArchivos(0))
 
-            pLanzar(Sub() RaiseEvent OnFingerTouching(Me, EventArgs.Empty))
-            pLanzar(Sub() RaiseEvent OnImageReceived(Me, New IZKFPEngXEvents_OnImageReceivedEvent))
-            pLanzar(Sub() RaiseEvent OnCapture(Me, New IZKFPEngXEvents_OnCaptureEvent(sTemplate <> "")))
-            pLanzar(Sub() RaiseEvent OnFingerLeaving(Me, EventArgs.Empty))
+            RaiseEvent OnFingerTouching(Me, EventArgs.Empty)
+            RaiseEvent OnImageReceived(Me, New IZKFPEngXEvents_OnImageReceivedEvent)
+            RaiseEvent OnCapture(Me, New IZKFPEngXEvents_OnCaptureEvent(sTemplate <> ""))
+            RaiseEvent OnFingerLeaving(Me, EventArgs.Empty)
             If bCapturando Then oVigia.Start()
-        End Sub
-
-        ''' <summary>
-        ''' Como en un control ActiveX, el error de un manejador de eventos vuelve al control, que lo
-        ''' descarta y sigue con la captura; aqui se informa en la salida de errores. (En Linux de 64
-        ''' bits el hdc que OnImageReceived pasa a Integer no cabe en 32 bits.)
-        ''' </summary>
-        Private Sub pLanzar(ByVal oEvento As Action)
-            Try
-                oEvento()
-            Catch ex As Exception
-                Console.Error.WriteLine("AxZKFPEngX: error en un manejador de eventos: " & ex.Message)
-            End Try
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
