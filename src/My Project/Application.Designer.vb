@@ -16,6 +16,16 @@ Namespace My
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.ComedorVirtual.FormFondo
         End Sub
+
+        ' FormFondo se cierra dentro de su propio Load, cuando se cierra formPrincipal. Mono muestra
+        ' el formulario principal despues de ese Load y, ya desechado, lanza ObjectDisposedException:
+        ' el programa ya termino.
+        Protected Overrides Sub OnRun()
+            Try
+                MyBase.OnRun()
+            Catch ex As Global.System.ObjectDisposedException When ex.ObjectName = GetType(Global.ComedorVirtual.FormFondo).FullName
+            End Try
+        End Sub
     End Class
 
 End Namespace
