@@ -42,7 +42,7 @@ Public Class PruebasPantallas
         Assert.Contains("Listo para operar", IO.File.ReadAllText(IO.Path.Combine(Kiosco.sDirectorio,
                         "Log-comedor-" & Now.Year & "." & Now.Month & "." & Now.Day & ".txt")))
 
-        ' La salida, arrancando como el programa: FormFondo en su propio hilo, con sus propias
+        ' La salida, arrancando FormFondo como el programa, en su propio hilo, con sus propias
         ' instancias de My.Forms, abre formPrincipal como dialogo; "Salir" cierra los dos.
         Dim fPrincipalDelHilo As formPrincipal = Nothing
         Dim oHilo As New Threading.Thread(
@@ -56,7 +56,10 @@ Public Class PruebasPantallas
                                             End If
                                         End Sub
                 oSalir.Start()
-                Application.Run(Global.ComedorVirtual.My.MyProject.Forms.FormFondo)
+                Try
+                    Application.Run(Global.ComedorVirtual.My.MyProject.Forms.FormFondo)
+                Catch ex As ObjectDisposedException
+                End Try
             End Sub)
         oHilo.SetApartmentState(Threading.ApartmentState.STA)
         oHilo.Start()
