@@ -211,18 +211,15 @@ Public Class Kiosco
     ''' El texto del proximo ticket que deja la impresora PDF en ~/PDF.
     ''' </summary>
     Public Shared Function fEsperarTicket(ByVal aAnteriores As String()) As String
-        Dim sCarpeta As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
         Dim dLimite As Date = Now.AddSeconds(30)
         While Now < dLimite
-            If IO.Directory.Exists(sCarpeta) Then
-                For Each sPdf In IO.Directory.GetFiles(sCarpeta, "*.pdf").Except(aAnteriores)
-                    Dim oProceso = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & sPdf & """ -") With {
-                        .UseShellExecute = False, .RedirectStandardOutput = True})
-                    Dim sTexto As String = oProceso.StandardOutput.ReadToEnd()
-                    oProceso.WaitForExit()
-                    If oProceso.ExitCode = 0 AndAlso sTexto.Contains("CUIT") Then Return sTexto
-                Next
-            End If
+            For Each sPdf In fTickets().Except(aAnteriores)
+                Dim oProceso = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & sPdf & """ -") With {
+                    .UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim sTexto As String = oProceso.StandardOutput.ReadToEnd()
+                oProceso.WaitForExit()
+                If oProceso.ExitCode = 0 AndAlso sTexto.Contains("CUIT") Then Return sTexto
+            Next
             Threading.Thread.Sleep(300)
         End While
         Return ""
