@@ -366,7 +366,9 @@ sigo:
 
         ' error_input holds the slot that just received a quantity. The failed item is removed by
         ' resetting both its id and quantity to -1, which marks the slot free for the next item.
-        ' Coming from code entry, error_input is -1 and nothing is reset.
+        ' Coming from code entry, error_input is -1 and nothing is reset. sigo1 (menu not allowed
+        ' for the diner) frees its slot here too.
+sigo4:
         If error_input = 1 Then
             oConsumo.idMenu1 = -1
             oConsumo.cantMenu1 = -1
@@ -403,15 +405,7 @@ sigo:
 
 sigo1:
         lblDato.Text = "Menu NO permitido"
-
-        For nI = 0 To 1200
-            lblDato.Refresh()
-        Next
-        lblDato.Text = "Ingrese codigo menu:"
-        txtDato.Text = ""
-        txtDato.Visible = True
-        txtDato.Select()
-        Exit Sub
+        GoTo sigo4
 
 sigo2:
         If IsNumeric(txtDato.Text) = False Then

@@ -52,16 +52,21 @@ Public Class PruebasConsumo
     <Theory>
     <InlineData("", "99", "Menu Incorrecto!!!")>
     <InlineData("", "20|2", "Cantidad no permitida.")>
-    <InlineData("INSERT INTO rel_persona_comedor_menu VALUES (1, 2);", "10|1", "Menu NO permitido")>
+    <InlineData("INSERT INTO rel_persona_comedor_menu VALUES (1, 2);", "10|1|20|1", "Menu NO permitido", "2 1 150.00")>
     <InlineData("", "10|1||10|1", "Error repite menu")>
     <InlineData("UPDATE parametro_comedor SET control_consumos_menu = 'S';" & sUnMinuto & "INSERT INTO consumo_menu VALUES (90, 2, 1, 150);", "20|1", "Error cantidad menu por dia")>
     <InlineData("UPDATE parametro_comedor SET control_horario_menu = 'S'; UPDATE menu SET hora_desde = '23:59', hora_hasta = '00:00' WHERE id_menu = 2;", "20|1", "Error horario de menu")>
     <InlineData("UPDATE parametro_comedor SET control_menus_consumo = 'S'; UPDATE persona_comedor SET menu_por_consumo = 2;", "10|1||20|1", "llego al maximo de items por ticket")>
-    Public Sub pRechazaUnItem(ByVal sSQL As String, ByVal sDatos As String, ByVal sMensaje As String)
+    Public Sub pRechazaUnItem(ByVal sSQL As String, ByVal sDatos As String, ByVal sMensaje As String, Optional ByVal sRegistrado As String = Nothing)
         pPreparar(sSQL)
         pTarjeta("12345")
         pIngresar(sDatos.Split("|"c))
         Assert.Contains(sMensaje, oMensajes)
+        If sRegistrado IsNot Nothing Then
+            ' Lo rechazado no queda en el pedido: solo se graba lo que se pidio despues.
+            pTecla(Keys.Add)
+            Assert.Equal(sRegistrado, fValor("SELECT string_agg(id_menu || ' ' || cantidad || ' ' || valor_unitario, '|') FROM consumo_menu"))
+        End If
     End Sub
 
     <Theory>
