@@ -77,6 +77,7 @@ Public Class formCFG
         Dim oCMD As New OleDbCommand
 
         Try
+            If oCNX IsNot Nothing Then oCNX.Close()
             oCNX = New OleDbConnection
             Select Case cbMotor.Text
                 Case "MS-SQL Server"

@@ -540,8 +540,9 @@ sigo3:
 
                     'PARA LECTOR URU
 
-
-                    If fInicializarURU(disURU) = 1 Then
+                    ' The engine is started once; its result picks the message.
+                    Dim error_ini_uru As Integer = fInicializarURU(disURU)
+                    If error_ini_uru = 1 Then
                         lblDato.Text = "Coloque el dedo en el lector"
                         lblTarea.Text = ""
                         lblHelp.Text = " (+) Cambia a tarjeta"
@@ -549,15 +550,15 @@ sigo3:
                         txtTarjeta.Visible = False
                     Else
 
-                        If fInicializarURU(disURU) = -1 Then
+                        If error_ini_uru = -1 Then
                             lblDato.Text = "No se puede inicializar el driver del lector de huellas."
                             bOperar = False
                         Else
-                            If fInicializarURU(disURU) = -2 Then
+                            If error_ini_uru = -2 Then
                                 lblDato.Text = "No esta conectado el lector de huellas"
                                 bOperar = False
                             Else
-                                If fInicializarURU(disURU) = -3 Then
+                                If error_ini_uru = -3 Then
                                     lblDato.Text = "No se puede inicializar el disp. URU. Verifique"
                                     bOperar = False
                                 End If
@@ -710,7 +711,8 @@ sigo3:
             Call mGeneral.pBuscarReloj()
             If mGeneral.oSistemaCFG.IdReloj > 0 Then
                 mGeneral.oSistemaCFG.BuscarRELOJ = False
-                mGeneral.oSistemaCFG.BuscarURU = True
+                ' Only a fingerprint terminal has an engine to start; a card terminal has none.
+                mGeneral.oSistemaCFG.BuscarURU = (oSistemaCFG.Dispositivo = dUru9 Or oSistemaCFG.Dispositivo = dUru10)
             Else
                 lblDato.Text = "No se encuenta la terminal. Verifique ..."
             End If
@@ -1579,6 +1581,8 @@ sigo3:
                     odr.Close()
 
                 Catch ex As Exception
+                    mGeneral.pEscribirLog("Error: " & ex.Message & ". Rutina pCargarCarta")
+                    If odr IsNot Nothing Then odr.Close()
                     mGeneral.bLeerLocal = True
 
                 End Try
@@ -1701,6 +1705,7 @@ sigo3:
 
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Rutina pCargarCarta", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    If odr IsNot Nothing Then odr.Close()
                     bLeerLocal = True
 
                 End Try
@@ -1736,15 +1741,15 @@ sigo3:
 
                                     If oPersona.Menus.Item(nM) = arrMenu(0) Then
                                         lvCarta.Items().Add(arrMenu(1) & " - " + arrMenu(2) & " - $ " & precioMenu)
-                                        If nI >= 24 Then FormCarta.lvCarta1.Items.Add(litem)
-                                        If nI < 24 Then FormCarta.lvCarta2.Items.Add(litem)
+                                        If nI <= 24 Then FormCarta.lvCarta1.Items.Add(litem)
+                                        If nI > 24 Then FormCarta.lvCarta2.Items.Add(litem)
                                     End If
                                 Next
                             Else
 
                                 lvCarta.Items().Add(arrMenu(1) & " - " + arrMenu(2) & " - $ " & precioMenu)
-                                If nI >= 24 Then FormCarta.lvCarta1.Items.Add(litem)
-                                If nI < 24 Then FormCarta.lvCarta2.Items.Add(litem)
+                                If nI <= 24 Then FormCarta.lvCarta1.Items.Add(litem)
+                                If nI > 24 Then FormCarta.lvCarta2.Items.Add(litem)
 
                             End If
 
@@ -1860,7 +1865,8 @@ sigo3:
                 pGenerarConsumo(idPersona)
 
             Catch ex As Exception
-
+                pEscribirLog("Error: " & ex.Message & ". Rutina disURU_OnCapture")
+                idPersona = -1
             End Try
 
             ' Covers both a failed match and an exception above; a successful match has already

@@ -399,6 +399,7 @@ Module mGeneral
         Try
             pEscribirLog("Conectando a la BD ...")
 
+            If oCNX IsNot Nothing Then oCNX.Close()
             oCNX = New OleDbConnection
 
             Select Case oSistemaCFG.motorCC
@@ -1493,6 +1494,7 @@ buscarLocal:
         Dim result As Long
         Dim cmd As New OleDbCommand
         Dim rdLector As OleDbDataReader
+        Dim oTransaccion As OleDbTransaction = Nothing
         Dim fecha As String
 
         formPrincipal.lblDato.Text = "Grabando consumo ..."
@@ -1526,37 +1528,43 @@ buscarLocal:
                 result += 1
 
                 ' The consumo_persona header row goes in first because every consumo_menu row
-                ' below carries the same id_consumo.
+                ' below carries the same id_consumo. Header and rows go in one transaction: if an
+                ' insert fails, none of them stays, and the whole order goes to the local file.
+                oTransaccion = cnx.BeginTransaction()
+                cmd.Transaction = oTransaccion
                 cmd.CommandText = "insert into consumo_persona (id_consumo,id_persona,fecha, id_reloj) values " &
                                   "(" & result & "," & consumo.idPersona & ",'" & fecha & "'," & oSistemaCFG.IdReloj & ")"
                 cmd.ExecuteNonQuery()
                 ' Slot 1 is always inserted. Slots 2 to 5 are inserted only when their menu id is
-                ' above 0, which excludes the -1 set by cConsumo.Inicializar.
+                ' above 0, which excludes the -1 set by cConsumo.Inicializar. Conversion.Str
+                ' writes the price with a '.', whatever the system's decimal separator.
                 cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " &
-                                  " (" & result & "," & consumo.idMenu1 & "," & consumo.cantMenu1 & "," & consumo.precioMenu1 & ")"
+                                  " (" & result & "," & consumo.idMenu1 & "," & consumo.cantMenu1 & "," & Conversion.Str(consumo.precioMenu1) & ")"
                 cmd.ExecuteNonQuery()
                 If consumo.idMenu2 > 0 Then
                     cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & result & "," & consumo.idMenu2 & "," & consumo.cantMenu2 & "," & consumo.precioMenu2 & ")"
+                               " (" & result & "," & consumo.idMenu2 & "," & consumo.cantMenu2 & "," & Conversion.Str(consumo.precioMenu2) & ")"
                     cmd.ExecuteNonQuery()
                 End If
                 If consumo.idMenu3 > 0 Then
                     cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & result & "," & consumo.idMenu3 & "," & consumo.cantMenu3 & "," & consumo.precioMenu3 & ")"
+                               " (" & result & "," & consumo.idMenu3 & "," & consumo.cantMenu3 & "," & Conversion.Str(consumo.precioMenu3) & ")"
                     cmd.ExecuteNonQuery()
                 End If
                 If consumo.idMenu4 > 0 Then
                     cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & result & "," & consumo.idMenu4 & "," & consumo.cantMenu4 & "," & consumo.precioMenu4 & ")"
+                               " (" & result & "," & consumo.idMenu4 & "," & consumo.cantMenu4 & "," & Conversion.Str(consumo.precioMenu4) & ")"
                     cmd.ExecuteNonQuery()
                 End If
                 If consumo.idMenu5 > 0 Then
                     cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & result & "," & consumo.idMenu5 & "," & consumo.cantMenu5 & "," & consumo.precioMenu5 & ")"
+                               " (" & result & "," & consumo.idMenu5 & "," & consumo.cantMenu5 & "," & Conversion.Str(consumo.precioMenu5) & ")"
                     cmd.ExecuteNonQuery()
                 End If
+                oTransaccion.Commit()
 
             Catch ex As Exception
+                If oTransaccion IsNot Nothing AndAlso cnx.State = ConnectionState.Open Then oTransaccion.Rollback()
                 pEscribirLog("Error en fGrabarConsumo: " & ex.Message)
                 pEscribirLog(cmd.CommandText)
                 formPrincipal.lblEstadoBD.Text = "Error de conexion"
@@ -1805,8 +1813,9 @@ grabarLocal:
 
     ''' <summary>
     ''' Rebuilds each local copy from the database, overwriting the file, then uploads pending
-    ''' consumptions. Any failure jumps to fin, so later files keep their previous contents and
-    ''' pending consumptions stay in their file.
+    ''' consumptions. A file is opened only once its query has run, so a failed query leaves it as
+    ''' it was. Any failure jumps to fin, so later files keep their previous contents and pending
+    ''' consumptions stay in their file. Returns True once everything has been done.
     ''' </summary>
     Function fSincronizarDatos(ByVal CNX As Data.OleDb.OleDbConnection) As Boolean
         Dim Result As Boolean
@@ -1815,6 +1824,8 @@ grabarLocal:
         Dim SW As IO.StreamWriter
         Dim aux As Long = -1
         Dim auxMenu As New cMenu
+        Dim lectorArchivo As IO.StreamReader = Nothing
+        Dim oTransaccion As Data.OleDb.OleDbTransaction = Nothing
 
         pEscribirLog("Sincronizando datos BD & LOCAL")
         formPrincipal.lblDato.Text = "Sincronizando datos locales con BD"
@@ -1840,10 +1851,10 @@ grabarLocal:
         Try
             ' Line format is id_empresa;razon_social;domicilio;cuit. pBuscarReloj reads fields 1
             ' to 3 of the first line.
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Empresa.txt", False)
             cmd.CommandText = "select * from empresa where fecha_baja is null and " & _
                               " id_empresa =  " & oSistemaCFG.idEmpresa
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Empresa.txt", False)
 
             While dtr.Read
                 SW.WriteLine(dtr("id_empresa") & ";" & dtr("razon_social") & ";" & dtr("domicilio") &
@@ -1867,10 +1878,10 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando parametros comedor ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Parametro_comedor.txt", False)
             cmd.CommandText = "select * from parametro_comedor where " & _
                               "id_empresa =  " & oSistemaCFG.idEmpresa
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Parametro_comedor.txt", False)
 
             While dtr.Read
                 ' Field order must match the indexes read in fLeerParametrosComedor: corte_dia
@@ -1899,10 +1910,10 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando menus automaticos ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\comedor_menu_automatico.txt", False)
             cmd.CommandText = "select * from comedor_menu_automatico where id_reloj =  " & oSistemaCFG.IdReloj & _
                               " and fecha_baja is null ORDER BY hora_desde"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\comedor_menu_automatico.txt", False)
 
             While dtr.Read
                 ' -1 stands for "no exclusive menu" in the local file.
@@ -1937,10 +1948,10 @@ grabarLocal:
         Try
             ' Only this kiosk's own reloj row is written. pBuscarReloj reads id_reloj and
             ' id_empresa from the first line.
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Reloj.txt", False)
             cmd.CommandText = "select * from reloj where fecha_baja is null and " & _
                               " id_reloj = " & oSistemaCFG.IdReloj & " order by id_reloj"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Reloj.txt", False)
 
             While dtr.Read
                 SW.WriteLine(dtr("id_reloj") & ";" & dtr("id_empresa") & ";" & dtr("descripcion"))
@@ -1963,11 +1974,11 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando menus ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Menu.txt", False)
             cmd.CommandText = "select * from menu where fecha_baja is null and " & _
                               " id_empresa = " & oSistemaCFG.idEmpresa & " order by id_menu"
 
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Menu.txt", False)
 
             While dtr.Read
                 ' Field order matches the indexes read by fBuscarMenu and fBuscarMenuID.
@@ -1993,10 +2004,10 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando listas de precio ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Rel_lista_precio_menu.txt", False)
             ' All price lists are exported, not only those of this company.
             cmd.CommandText = "select * from rel_lista_precio_menu order by id_menu, id_lista_precio"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Rel_lista_precio_menu.txt", False)
 
             While dtr.Read
                 SW.WriteLine(dtr("id_lista_precio") & ";" & dtr("id_menu") & ";" & dtr("precio"))
@@ -2019,7 +2030,6 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando personas ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Persona.txt", False)
             cmd.CommandText = "SELECT p.id_persona, p.nombre, p.apellido, p.tarjeta, p.tarjeta_zk, p.legajo, " & _
                               "pc.id_lista_precio, " & _
                               " pc.cantidad_consumo_por_dia, pc.ticket_comida, pc.tiempo_inhibicion, pc.id_persona_comedor, " & _
@@ -2029,6 +2039,7 @@ grabarLocal:
                               "pc.fecha_baja is null and " & _
                               "p.id_empresa = " & oSistemaCFG.idEmpresa & " ORDER BY p.id_persona"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Persona.txt", False)
 
             While dtr.Read
                 ' The local branch of fBuscarPersona reads these fields by position. tarjeta
@@ -2058,11 +2069,11 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando huellas ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Huella_persona.txt", False)
             cmd.CommandText = "select * from huella_persona where id_persona in " & _
                               "(select id_persona from persona where id_empresa = " & oSistemaCFG.idEmpresa & _
                               ") order by id_persona, dedo"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\Huella_persona.txt", False)
 
             While dtr.Read
                 ' Read back by fCargarBufferHuellas as id;dedo;template.
@@ -2086,11 +2097,11 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando rel_persona_reloj ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\rel_persona_reloj.txt", False)
             cmd.CommandText = "select * from rel_persona_reloj where id_persona in " & _
                               "(select id_persona from persona where id_empresa = " & oSistemaCFG.idEmpresa & _
                               ") order by id_persona, id_reloj"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\rel_persona_reloj.txt", False)
 
             While dtr.Read
                 SW.WriteLine(dtr("id_persona") & ";" & dtr("id_reloj"))
@@ -2113,11 +2124,11 @@ grabarLocal:
         formPrincipal.lblHelp.Text = "Sincronizando persona_comedor_menu ..."
         formPrincipal.lblHelp.Refresh()
         Try
-            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\persona_comedor_menu.txt", False)
             cmd.CommandText = "select * from rel_persona_comedor_menu" & _
                               " where id_menu in (select id_menu from menu where id_empresa = " & oSistemaCFG.idEmpresa & _
                               ") order by id_persona_comedor,id_menu"
             dtr = cmd.ExecuteReader
+            SW = New IO.StreamWriter(My.Application.Info.DirectoryPath & "\persona_comedor_menu.txt", False)
 
             While dtr.Read
                 ' Keyed by id_persona_comedor, which the local branch of fBuscarPersona matches
@@ -2144,9 +2155,14 @@ grabarLocal:
         Try
             If IO.File.Exists(My.Application.Info.DirectoryPath & "\Consumos.txt") Then
                 Dim Archivo As String
-                Dim lectorArchivo As New IO.StreamReader(My.Application.Info.DirectoryPath & "\Consumos.txt")
+                lectorArchivo = New IO.StreamReader(My.Application.Info.DirectoryPath & "\Consumos.txt")
                 Dim linea() As String
                 Dim ult As Long
+
+                ' All pending lines go in one transaction: if any insert fails, none stays, and
+                ' the whole file is uploaded again on the next sync.
+                oTransaccion = CNX.BeginTransaction()
+                cmd.Transaction = oTransaccion
 
                 While Not lectorArchivo.EndOfStream
                     Archivo = lectorArchivo.ReadLine()
@@ -2175,40 +2191,43 @@ grabarLocal:
                     ult = ult + 1
                     ' Field positions follow the line written by fGrabarConsumo. Index 0 is the
                     ' person, 1 the date text and 17 the reloj. Indexes 2-4, 5-7, 8-10, 11-13 and
-                    ' 14-16 hold menu, quantity and unit price for slots 1 to 5.
+                    ' 14-16 hold menu, quantity and unit price for slots 1 to 5. The price was
+                    ' written in the system's number format; Str gives it back with a '.'.
                     cmd.CommandText = "insert into consumo_persona (id_consumo,id_persona,fecha,id_reloj) values (" & ult & "," &
                                       linea(0) & ",'" & linea(1) & "'," & linea(17) & ")"
                     cmd.ExecuteNonQuery()
                     cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " &
-                                      " (" & ult & "," & linea(2) & "," & linea(3) & "," & linea(4) & ")"
+                                      " (" & ult & "," & linea(2) & "," & linea(3) & "," & Str(CDbl(linea(4))) & ")"
                     cmd.ExecuteNonQuery()
                     ' Comparing the text field with 0 converts it to a number. Unused slots were
                     ' written as -1 by Inicializar, so they are skipped here just as
                     ' fGrabarConsumo skips them.
                     If linea(5) > 0 Then
                         cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " &
-                               " (" & ult & "," & linea(5) & "," & linea(6) & "," & linea(7) & ")"
+                               " (" & ult & "," & linea(5) & "," & linea(6) & "," & Str(CDbl(linea(7))) & ")"
                         cmd.ExecuteNonQuery()
                     End If
                     If linea(8) > 0 Then
                         cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & ult & "," & linea(8) & "," & linea(9) & "," & linea(10) & ")"
+                               " (" & ult & "," & linea(8) & "," & linea(9) & "," & Str(CDbl(linea(10))) & ")"
                         cmd.ExecuteNonQuery()
                     End If
                     If linea(11) > 0 Then
                         cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & ult & "," & linea(11) & "," & linea(12) & "," & linea(13) & ")"
+                               " (" & ult & "," & linea(11) & "," & linea(12) & "," & Str(CDbl(linea(13))) & ")"
                         cmd.ExecuteNonQuery()
                     End If
                     If linea(14) > 0 Then
                         cmd.CommandText = " insert into consumo_menu (id_consumo,id_menu,cantidad,valor_unitario) values " & _
-                               " (" & ult & "," & linea(14) & "," & linea(15) & "," & linea(16) & ")"
+                               " (" & ult & "," & linea(14) & "," & linea(15) & "," & Str(CDbl(linea(16))) & ")"
                         cmd.ExecuteNonQuery()
                     End If
                 End While
+                oTransaccion.Commit()
                 lectorArchivo.Close()
                 ' The pending file is removed only after the loop has inserted every line. If any
-                ' insert throws, control goes to the Catch below and the file stays in place.
+                ' insert throws, control goes to the Catch below, which undoes the lines already
+                ' inserted and closes the file, and the file stays in place.
                 IO.File.Delete(My.Application.Info.DirectoryPath & "\Consumos.txt")
             End If
 
@@ -2217,8 +2236,11 @@ grabarLocal:
             Next
             formPrincipal.lblHelp.Text = ""
             formPrincipal.lblHelp.Refresh()
+            Result = True
 
         Catch ex As Exception
+            If oTransaccion IsNot Nothing AndAlso CNX.State = ConnectionState.Open Then oTransaccion.Rollback()
+            If lectorArchivo IsNot Nothing Then lectorArchivo.Close()
             pEscribirLog("Error: " & ex.Message & ". CMD= " & cmd.CommandText & ". Rutina fSincronizarDatos")
         End Try
 fin:

@@ -39,6 +39,31 @@ Namespace Global.System.Data.OleDb
             oConexion = New OdbcConnection(oCadena.ConnectionString)
             oConexion.Open()
         End Sub
+
+        Public Sub Close()
+            If oConexion IsNot Nothing Then oConexion.Close()
+        End Sub
+
+        Public Function BeginTransaction() As OleDbTransaction
+            If oConexion Is Nothing Then Throw New InvalidOperationException("La conexion no esta abierta.")
+            Return New OleDbTransaction(oConexion.BeginTransaction())
+        End Function
+    End Class
+
+    Public Class OleDbTransaction
+        Friend oTransaccion As OdbcTransaction
+
+        Friend Sub New(ByVal pTransaccion As OdbcTransaction)
+            oTransaccion = pTransaccion
+        End Sub
+
+        Public Sub Commit()
+            oTransaccion.Commit()
+        End Sub
+
+        Public Sub Rollback()
+            oTransaccion.Rollback()
+        End Sub
     End Class
 
     Public Class OleDbParameterCollection
@@ -56,6 +81,7 @@ Namespace Global.System.Data.OleDb
     Public Class OleDbCommand
         Public Property Connection As OleDbConnection
         Public Property CommandText As String = ""
+        Public Property Transaction As OleDbTransaction
         Public ReadOnly Property Parameters As New OleDbParameterCollection
 
         Private Function fCrearComando() As OdbcCommand
@@ -63,6 +89,7 @@ Namespace Global.System.Data.OleDb
                 Throw New InvalidOperationException("La conexion no esta abierta.")
             End If
             Dim oComando As New OdbcCommand(CommandText, Connection.oConexion)
+            If Transaction IsNot Nothing Then oComando.Transaction = Transaction.oTransaccion
             For Each oValor As Object In Parameters.oValores
                 oComando.Parameters.AddWithValue("?", oValor)
             Next

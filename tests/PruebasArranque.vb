@@ -17,4 +17,14 @@ Public Class PruebasArranque
         Assert.Equal("1;Juan;Gomez;12345;L1;1;2;1000.00;00:30;1;12345;3;N",
                      IO.File.ReadAllLines(IO.Path.Combine(Kiosco.sDirectorio, "Persona.txt"))(0))
     End Sub
+
+    <Fact>
+    Public Sub pTimer1UbicaElRelojDeTarjetaSinEncenderElLectorDeHuellas()
+        pPreparar("")
+        pEnUI(Sub() oSistemaCFG.BuscarRELOJ = True)
+        pEvento(Function() fPrincipal, "Timer1_Tick", EventArgs.Empty)
+        Assert.Equal(1, oSistemaCFG.IdReloj)
+        Assert.False(oSistemaCFG.BuscarURU)
+        Assert.DoesNotContain("lector de huellas NO conectado", oMensajes)
+    End Sub
 End Class

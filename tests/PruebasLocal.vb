@@ -39,6 +39,69 @@ Public Class PruebasLocal
     End Sub
 
     <Fact>
+    Public Sub pUnRenglonQueNoSeGrabaNoDejaElPedidoAMedias()
+        pPreparar("")
+        pEjecutar("ALTER TABLE consumo_menu RENAME TO consumo_menu_cerrada")
+        Try
+            pTarjeta("12345")
+            pIngresar("10", "1")
+            pTecla(Keys.Add)
+        Finally
+            pEjecutar("ALTER TABLE consumo_menu_cerrada RENAME TO consumo_menu")
+        End Try
+        Assert.Equal(0, fConsumos())
+        Assert.Single(IO.File.ReadAllLines(sPendientes))
+
+        pEvento(Function() fPrincipal, "Timer2_Tick", EventArgs.Empty)
+        Assert.Equal("1 1 300.00", fValor("SELECT string_agg(id_persona || ' ' || cantidad || ' ' || valor_unitario, '|') FROM consumo_persona JOIN consumo_menu USING (id_consumo)"))
+        Assert.Equal(1, fConsumos())
+    End Sub
+
+    <Fact>
+    Public Sub pUnaLineaQueNoSubeNoDejaLasAnterioresNiTomaElArchivo()
+        pPreparar("")
+        pSinBase()
+        IO.File.WriteAllLines(sPendientes, {"1;2026-12-01 12:00;1;1;300;-1;-1;0;-1;-1;0;-1;-1;0;-1;-1;0;1",
+                                            "1;2026-12-02 12:00;9;1;300;-1;-1;0;-1;-1;0;-1;-1;0;-1;-1;0;1"})
+        Try
+            pEvento(Function() fPrincipal, "Timer2_Tick", EventArgs.Empty)
+            Assert.Equal(0, fConsumos())
+            Assert.Equal(2, IO.File.ReadAllLines(sPendientes).Length)
+
+            ' El archivo queda libre: si la base vuelve a fallar, el pedido se anota en el.
+            pEnUI(Sub() bLeerLocal = True)
+            Assert.Equal(-999, fEnUI(Function() fGrabarConsumo(oConsumo, oCNX)))
+        Finally
+            IO.File.Delete(sPendientes)
+            pEnUI(Sub() pConectarBD())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub pGrabaYSubePreciosConDecimalesConComaDecimal()
+        pPreparar("UPDATE rel_lista_precio_menu SET precio = 80.5 WHERE id_menu = 3;")
+        ' La cultura de este hilo pasa al hilo de ventanas en cada Invoke.
+        Dim oCultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-AR")
+        Try
+            pTarjeta("12345")
+            pIngresar("30", "1")
+            pTecla(Keys.Add)
+            pSinBase()
+            pTarjeta("12345")
+            pIngresar("30", "1")
+            pTecla(Keys.Add)
+            pEvento(Function() fPrincipal, "Timer2_Tick", EventArgs.Empty)
+            Assert.Equal("3 1 80.50|3 1 80.50", fValor("SELECT string_agg(id_menu || ' ' || cantidad || ' ' || valor_unitario, '|') FROM consumo_menu"))
+            Assert.Equal(2, fConsumos())
+            Assert.False(IO.File.Exists(sPendientes))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCultura
+            IO.File.Delete(sPendientes)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub pBuscaLocalPorTarjetaYCuentaLosPendientes()
         pPreparar("")
         pSinBase()
