@@ -1120,6 +1120,7 @@ sigo3:
                                 If oPersona.saldo > 0 And (oConsumo.totalConsumo - oPersona.saldo) <= 0 Then ' NO HAY HUBO PAGO EN EFECTIVO
                                     oConsumo.pEfectivo = 0
                                     oConsumo.pTicket = oConsumo.totalConsumo
+                                    oConsumo.pSaldo = oPersona.saldo - oConsumo.totalConsumo
                                     lvConsumo.Items().Add("$$ en ticket                            $ " & Format(oConsumo.totalConsumo, "00.00"))
                                     lvConsumo.Items().Add("$$ en efectivo                        $ 000.00")
                                     lvConsumo.Items().Add("----------------------------------------------------")

@@ -104,10 +104,12 @@ Public Class PruebasConsumo
 
     <Fact>
     Public Sub pEmiteElMenuAutomaticoDelHorario()
-        pPreparar("UPDATE parametro_comedor SET emision_automatica = 'S'; INSERT INTO comedor_menu_automatico VALUES (1, 1, 2, '00:00', '23:59', 2, NULL);")
+        pPreparar("UPDATE parametro_comedor SET emision_automatica = 'S', dia_inicio_cierre = 1; INSERT INTO comedor_menu_automatico VALUES (1, 1, 2, '00:00', '23:59', 2, NULL);")
         pTarjeta("12345")
         Assert.Contains("Menu Automatico: Milanesa", oMensajes)
         Assert.Equal("1 2 300.00", fValor("SELECT id_menu || ' ' || cantidad || ' ' || valor_unitario FROM consumo_menu"))
+        ' El saldo que queda, el que imprime el ticket: 1000 - 600.
+        Assert.Equal({600, 0, 400}, {CInt(oConsumo.pTicket), CInt(oConsumo.pEfectivo), CInt(oConsumo.pSaldo)})
         Assert.Contains("00:00 a 23:59 - 1 - Milanesa", fEnUI(Function() fPrincipal.lvCarta.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()))
     End Sub
 
