@@ -590,9 +590,8 @@ sigo3:
    
     ''' <summary>
     ''' info.cfg is read by position, one setting per line in the order written below; the key
-    ''' before '=' is ignored. A missing or empty line takes the default, because a Nothing string
-    ''' equals "" in VB. A line without '=' makes parrafo(1) throw. A value containing '=' keeps
-    ''' only the part before the next '='.
+    ''' before '=' is ignored. A missing or empty line, or one without '=', takes the default (InStr
+    ''' of a Nothing string is 0). A value containing '=' keeps only the part before the next '='.
     ''' </summary>
     Public Sub pInicializarAplicacion()
 
@@ -624,63 +623,63 @@ sigo3:
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "serverCC=localhost"
+        If InStr(strAux, "=") = 0 Then strAux = "serverCC=localhost"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.serverCC = parrafo(1)
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "motorCC=PostgreSQL"
+        If InStr(strAux, "=") = 0 Then strAux = "motorCC=PostgreSQL"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.motorCC = parrafo(1)
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "userCC=sysdba"
+        If InStr(strAux, "=") = 0 Then strAux = "userCC=sysdba"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.userCC = parrafo(1)
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "passCC=masterkey"
+        If InStr(strAux, "=") = 0 Then strAux = "passCC=masterkey"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.passCC = parrafo(1)
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "bdCC=cronos"
+        If InStr(strAux, "=") = 0 Then strAux = "bdCC=cronos"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.bdCC = parrafo(1)
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "Reloj=Comedor"
+        If InStr(strAux, "=") = 0 Then strAux = "Reloj=Comedor"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.Reloj = parrafo(1)
 
         '------------
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "Dispositivo=Tarjeta"
+        If InStr(strAux, "=") = 0 Then strAux = "Dispositivo=Tarjeta"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.Dispositivo = parrafo(1)
 
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "ImprimirPrecio=S"
+        If InStr(strAux, "=") = 0 Then strAux = "ImprimirPrecio=S"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.ImprimirPrecio = parrafo(1)
 
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "ImprimirTicket=S"
+        If InStr(strAux, "=") = 0 Then strAux = "ImprimirTicket=S"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.ImprimirTicket = parrafo(1)
 
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "UltimosConsumos=N"
+        If InStr(strAux, "=") = 0 Then strAux = "UltimosConsumos=N"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.UltimosConsumos = parrafo(1)
 
         strAux = reader.ReadLine()
-        If strAux = "" Then strAux = "maximizarListas=N"
+        If InStr(strAux, "=") = 0 Then strAux = "maximizarListas=N"
         parrafo = Split(strAux, "=")
         mGeneral.oSistemaCFG.maximizarListas = parrafo(1)
 
