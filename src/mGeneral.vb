@@ -1567,6 +1567,7 @@ buscarLocal:
                 If oTransaccion IsNot Nothing AndAlso cnx.State = ConnectionState.Open Then oTransaccion.Rollback()
                 pEscribirLog("Error en fGrabarConsumo: " & ex.Message)
                 pEscribirLog(cmd.CommandText)
+                bLeerLocal = True
                 formPrincipal.lblEstadoBD.Text = "Error de conexion"
                 formPrincipal.lblEstadoBD.ForeColor = Color.Red
                 formPrincipal.lblEstadoBD.Refresh()

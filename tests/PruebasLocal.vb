@@ -51,6 +51,7 @@ Public Class PruebasLocal
         End Try
         Assert.Equal(0, fConsumos())
         Assert.Single(IO.File.ReadAllLines(sPendientes))
+        Assert.Equal("Aproxime la tarjeta al lector", fEnUI(Function() fPrincipal.lblDato.Text))
 
         pEvento(Function() fPrincipal, "Timer2_Tick", EventArgs.Empty)
         Assert.Equal("1 1 300.00", fValor("SELECT string_agg(id_persona || ' ' || cantidad || ' ' || valor_unitario, '|') FROM consumo_persona JOIN consumo_menu USING (id_consumo)"))
