@@ -1535,7 +1535,7 @@ sigo3:
     End Sub
 
     Public Sub pCargarCarta()
-        Dim odr As OleDbDataReader
+        Dim odr As OleDbDataReader = Nothing
         Dim ocmd As New OleDb.OleDbCommand
         Dim arrMenu() As String
         Dim nM As Integer
