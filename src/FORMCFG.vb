@@ -49,7 +49,7 @@ Public Class formCFG
         oCMD.Connection = oCNX
 
         Try
-            If oCNX.State = 0 Then
+            If oCNX.State = ConnectionState.Closed Then
                 oCNX.Open()
             End If
 
@@ -96,7 +96,7 @@ Public Class formCFG
                 cbReloj.Items.Clear()
                 Dim oDR As OleDbDataReader
 
-                If oCNX.State = 0 Then
+                If oCNX.State = ConnectionState.Closed Then
                     oCNX.Open()
                 End If
 

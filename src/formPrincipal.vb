@@ -28,7 +28,7 @@ Public Class formPrincipal
         Dim error_input As Integer = -1
 
         If e.KeyCode = Keys.Enter Then
-            If mGeneral.oSistemaCFG.Estado = 2 And txtDato.Text.Length > 0 Then
+            If mGeneral.oSistemaCFG.Estado = estCONSUMO And txtDato.Text.Length > 0 Then
                 'Llega y vienen los dos datos. presiono enter para ingresar el  codigo de menu
                 If lblDato.Text = "Ingrese codigo menu:" Then
 
@@ -204,7 +204,7 @@ Public Class formPrincipal
                         Exit Sub
                     Else
                         lblDato.Text = "Error tarjeta !!!"
-                        mGeneral.oSistemaCFG.Estado = 1
+                        mGeneral.oSistemaCFG.Estado = estPERSONA
                         lblHelp.Visible = False
                         ' Counted loops like this are the only pause before a message is replaced.
                         ' They block other input meanwhile and their length depends on machine
@@ -216,7 +216,7 @@ Public Class formPrincipal
                         Exit Sub
                     End If
                 Else
-                    If mGeneral.oSistemaCFG.Estado = 2 And ((lblDato.Text = "Desea continuar pidiendo?")) Then
+                    If mGeneral.oSistemaCFG.Estado = estCONSUMO And ((lblDato.Text = "Desea continuar pidiendo?")) Then
                         lblDato.Text = "Ingrese codigo menu:"
                         lblHelp.Text = "(ENTER) confirma   (-) cancela pedido"
                         txtDato.Text = ""
@@ -230,7 +230,7 @@ Public Class formPrincipal
 
 
         Else
-            If mGeneral.oSistemaCFG.Estado = 2 And e.KeyCode = Keys.Add Then
+            If mGeneral.oSistemaCFG.Estado = estCONSUMO And e.KeyCode = Keys.Add Then
 
                 ' + closes the order only from these three prompts. Elsewhere in Estado 2 it is
                 ' ignored.
@@ -296,20 +296,20 @@ Public Class formPrincipal
                     ' Added to the recent list whether or not the order was saved or printed.
                     mGeneral.pAgregarUltimoConsumo(lvUltimosConsumos, oPersona.Apynom, oMenu.descripcion, True)
                     ' Estado 1 ends the order, so later +, - and Enter keys no longer act on it.
-                    mGeneral.oSistemaCFG.Estado = 1
+                    mGeneral.oSistemaCFG.Estado = estPERSONA
 
                     Exit Sub
                 End If
 
             Else
-                If mGeneral.oSistemaCFG.Estado = 2 And e.KeyCode = Keys.Subtract Then
+                If mGeneral.oSistemaCFG.Estado = estCONSUMO And e.KeyCode = Keys.Subtract Then
 
                     Me.pCancelarConsumo()
-                    mGeneral.oSistemaCFG.Estado = 1
+                    mGeneral.oSistemaCFG.Estado = estPERSONA
                     Exit Sub
                 Else
                     'si es el estado inicial de operacion, es decir esperando GO + o comienzo de items -
-                    If mGeneral.oSistemaCFG.Estado = 1 And e.KeyCode = Keys.Add Then
+                    If mGeneral.oSistemaCFG.Estado = estPERSONA And e.KeyCode = Keys.Add Then
 
                         ' + while waiting switches a fingerprint terminal to card entry.
                         lblDato.Text = "Aproxime la tarjeta al lector"
@@ -326,7 +326,7 @@ Public Class formPrincipal
                         Exit Sub
 
                     Else
-                        If mGeneral.oSistemaCFG.Estado = 1 And e.KeyCode = Keys.Subtract Then
+                        If mGeneral.oSistemaCFG.Estado = estPERSONA And e.KeyCode = Keys.Subtract Then
                         End If
                     End If
                 End If
@@ -542,7 +542,7 @@ sigo3:
 
                     ' The engine is started once; its result picks the message.
                     Dim error_ini_uru As Integer = fInicializarURU(disURU)
-                    If error_ini_uru = 1 Then
+                    If error_ini_uru = eOK Then
                         lblDato.Text = "Coloque el dedo en el lector"
                         lblTarea.Text = ""
                         lblHelp.Text = " (+) Cambia a tarjeta"
@@ -550,15 +550,15 @@ sigo3:
                         txtTarjeta.Visible = False
                     Else
 
-                        If error_ini_uru = -1 Then
+                        If error_ini_uru = eUruDriver Then
                             lblDato.Text = "No se puede inicializar el driver del lector de huellas."
                             bOperar = False
                         Else
-                            If error_ini_uru = -2 Then
+                            If error_ini_uru = eUruNoConectado Then
                                 lblDato.Text = "No esta conectado el lector de huellas"
                                 bOperar = False
                             Else
-                                If error_ini_uru = -3 Then
+                                If error_ini_uru = eUruOtro Then
                                     lblDato.Text = "No se puede inicializar el disp. URU. Verifique"
                                     bOperar = False
                                 End If
@@ -577,7 +577,7 @@ sigo3:
                 End If
                 ' Set whether or not the reader started, so the terminal is back in the waiting
                 ' state.
-                oSistemaCFG.Estado = 1
+                oSistemaCFG.Estado = estPERSONA
                 Exit Sub
 
             End If
@@ -924,7 +924,7 @@ sigo3:
             Exit Sub
         End If
 
-        oSistemaCFG.Estado = 2
+        oSistemaCFG.Estado = estCONSUMO
         If oParametrosComedor.InicioCierre > 0 Then
             lblTarea.Text = "Bienvenido " & oPersona.Apynom & ". Saldo Actual: $ " & oPersona.saldo
             FormCarta.lblSaldo.Text = "$ " & oPersona.saldo
@@ -1154,7 +1154,7 @@ sigo3:
                         Call mGeneral.pAgregarUltimoConsumo(lvUltimosConsumos, oPersona.Apynom, oMenu.descripcion, True)
 
                     End If
-                    oSistemaCFG.Estado = 1
+                    oSistemaCFG.Estado = estPERSONA
 
                     Call pIniciarInteraccionUsuario()
                 Else
@@ -1196,7 +1196,7 @@ sigo3:
                 txtTarjeta.Select()
 
             End If
-            oSistemaCFG.Estado = 1
+            oSistemaCFG.Estado = estPERSONA
 
         End If
 
@@ -1216,7 +1216,7 @@ sigo3:
         ' cancela el consumo de una persona en proceso
         Dim nI As Integer
 
-        oSistemaCFG.Estado = 1
+        oSistemaCFG.Estado = estPERSONA
         txtDato.Visible = False
         lblHelp.Visible = False
         lvConsumo.Items().Add("Consumo cancelado")
@@ -1236,7 +1236,7 @@ sigo3:
 
         Dim nI As Integer
         ' Set first so the terminal is back in the waiting state even if printing fails.
-        oSistemaCFG.Estado = 1
+        oSistemaCFG.Estado = estPERSONA
 
         lblHelp.Visible = False
 
@@ -1779,12 +1779,12 @@ sigo3:
         ' syncing; KeyDown acts only in states 1 and 2, so keys do nothing meanwhile. It then
         ' restores the prompt, which sets Estado 1, and turns itself off. The designer runs this
         ' timer every 180000 ms (3 minutes), started only from Load when the database is down.
-        If mGeneral.oSistemaCFG.Estado <> 2 Then ' no esta cargando el consumo de una persona
+        If mGeneral.oSistemaCFG.Estado <> estCONSUMO Then ' no esta cargando el consumo de una persona
             If mGeneral.oSistemaCFG.BDConectada = False Then
                 Call mGeneral.pConectarBD()
                 If mGeneral.bLeerLocal = False Then
                     oParametrosComedor = fLeerParametrosComedor(oCNX, True)
-                    mGeneral.oSistemaCFG.Estado = 3
+                    mGeneral.oSistemaCFG.Estado = estSINCRONIZANDO
                     fSincronizarDatos(mGeneral.oCNX)
                     Call pMostrarParametros()
                     Call Me.pIniciarInteraccionUsuario()
@@ -1844,7 +1844,7 @@ sigo3:
 
         'identifica la huelll si  Estado = 1. los casos de consumo o carga de huella los resuelve FormURU
 
-        If oSistemaCFG.Estado = 1 Then
+        If oSistemaCFG.Estado = estPERSONA Then
 
             'Identifica  la persona. template1 o template 2 son interconvertibles
 

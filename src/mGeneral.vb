@@ -641,7 +641,7 @@ Module mGeneral
         Dim resultado As Integer
         Dim iRet As Integer
 
-        resultado = 1
+        resultado = eOK
         iRet = disURU.InitEngine()
 
         If iRet = 0 Then
@@ -654,7 +654,7 @@ Module mGeneral
             If oSistemaCFG.Dispositivo = dUru10 Then
                 disURU.FPEngineVersion = "10"
             End If
-            resultado = 1
+            resultado = eOK
         ElseIf iRet = 1 Then
             resultado = eUruDriver
             ' Every failure shuts the engine down and sets BuscarURU to True; success sets it to
