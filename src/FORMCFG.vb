@@ -9,23 +9,23 @@ Public Class formCFG
         formPrincipal.Timer2.Enabled = False
 
         cbMotor.Items.Clear()
-        cbMotor.Items.Add("PostgreSQL")
-        cbMotor.Items.Add("MS-SQL Server")
-        cbMotor.Items.Add("Oracle")
-        cbMotor.Items.Add("FirebirdSuperServer")
+        cbMotor.Items.Add(bdPG)
+        cbMotor.Items.Add(bdSQL)
+        cbMotor.Items.Add(bdORA)
+        cbMotor.Items.Add(bdFB)
         cbMotor.Text = oSistemaCFG.motorCC
         txtServer.Text = oSistemaCFG.serverCC
         txtBD.Text = oSistemaCFG.bdCC
         txtUser.Text = oSistemaCFG.userCC
         txtClave.Text = oSistemaCFG.passCC
 
-        If oSistemaCFG.Dispositivo = "Uru9" Then
+        If oSistemaCFG.Dispositivo = dUru9 Then
             rbUru9.Checked = True
         End If
-        If oSistemaCFG.Dispositivo = "Uru10" Then
+        If oSistemaCFG.Dispositivo = dUru10 Then
             rbUru10.Checked = True
         End If
-        If oSistemaCFG.Dispositivo = "Tarjeta" Then
+        If oSistemaCFG.Dispositivo = dTarjeta Then
             rbTarjeta.Checked = True
         End If
         If oSistemaCFG.ImprimirPrecio = "S" Then
@@ -80,13 +80,13 @@ Public Class formCFG
             If oCNX IsNot Nothing Then oCNX.Close()
             oCNX = New OleDbConnection
             Select Case cbMotor.Text
-                Case "MS-SQL Server"
+                Case bdSQL
                     oCNX.ConnectionString = "Provider=SQLOLEDB;Server=" & txtServer.Text & ";Database=" & txtBD.Text & ";Uid=" & txtUser.Text & ";Pwd=" & txtClave.Text & ";"
-                Case "PostgreSQL"
+                Case bdPG
                     oCNX.ConnectionString = "Provider=PostgreSQL OLE DB Provider;Data Source=" & txtServer.Text & ";location=" & txtBD.Text & ";User ID=" & txtUser.Text & ";password=" & txtClave.Text & ";"
-                Case "Oracle"
+                Case bdORA
                     oCNX.ConnectionString = "Provider=msdaora;Data Source=" & txtBD.Text & ";User Id=" & txtUser.Text & ";Password=" & txtClave.Text & ";"
-                Case "FirebirdSuperServer"
+                Case bdFB
 
             End Select
             oCNX.Open()
@@ -126,13 +126,13 @@ Public Class formCFG
             oSistemaCFG.passCC = Me.txtClave.Text
             oSistemaCFG.Reloj = cbReloj.Text
             If rbUru9.Checked = True Then
-                oSistemaCFG.Dispositivo = "Uru9"
+                oSistemaCFG.Dispositivo = dUru9
             End If
             If rbUru10.Checked = True Then
-                oSistemaCFG.Dispositivo = "Uru10"
+                oSistemaCFG.Dispositivo = dUru10
             End If
             If rbTarjeta.Checked = True Then
-                oSistemaCFG.Dispositivo = "Tarjeta"
+                oSistemaCFG.Dispositivo = dTarjeta
             End If
             If chkImprimirPrecio.Checked Then
                 oSistemaCFG.ImprimirPrecio = "S"

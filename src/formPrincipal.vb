@@ -30,7 +30,7 @@ Public Class formPrincipal
         If e.KeyCode = Keys.Enter Then
             If mGeneral.oSistemaCFG.Estado = estCONSUMO And txtDato.Text.Length > 0 Then
                 'Llega y vienen los dos datos. presiono enter para ingresar el  codigo de menu
-                If lblDato.Text = "Ingrese codigo menu:" Then
+                If lblDato.Text = pedirMenu Then
 
                     If IsNumeric(txtDato.Text) = True Then
                         oMenu = mGeneral.fBuscarMenu(txtDato.Text, oCNX)
@@ -69,7 +69,7 @@ Public Class formPrincipal
                                     End If
                                 End If
                             End If
-                            lblDato.Text = "Ingrese cantidad:"
+                            lblDato.Text = pedirCantidad
                             lblHelp.Text = "(ENTER) confirma   (-) cancela el pedido"
                             txtDato.Text = ""
                         Else
@@ -83,7 +83,7 @@ Public Class formPrincipal
 
                 Else
                     'Llega y vienen los dos datos. presiono enter para ingresar la cantidad
-                    If lblDato.Text = "Ingrese cantidad:" And txtDato.Text.Length > 0 Then
+                    If lblDato.Text = pedirCantidad And txtDato.Text.Length > 0 Then
                         ' Quantity must be numeric and no larger than cantidadPorConsumo of the
                         ' menu just entered. Otherwise sigo2 asks again for the quantity without
                         ' touching the slots.
@@ -157,13 +157,13 @@ Public Class formPrincipal
                                 ' All five slots are used, so input is hidden and only + (close)
                                 ' or - (cancel) can follow.
                                 If error_input = 5 Then
-                                    lblDato.Text = "Llego al maximo de 5 items"
+                                    lblDato.Text = llegoMaximo
                                     lblHelp.Text = "(+) cierra e imprime pedido  (-) cancela"
                                     txtDato.Text = ""
                                     txtDato.Visible = False
                                     Exit Sub
                                 ElseIf error_input = 6 Then
-                                    lblDato.Text = "llego al maximo de items por ticket"
+                                    lblDato.Text = llegoMaximoItems
                                     lblHelp.Text = "(+) cierra e imprime pedido  (-) cancela"
                                     txtDato.Text = ""
                                     txtDato.Visible = False
@@ -172,7 +172,7 @@ Public Class formPrincipal
 
 
                                 If error_input < 5 Then
-                                    lblDato.Text = "Desea continuar pidiendo?"
+                                    lblDato.Text = pedirContinuar
                                     lblHelp.Text = "(ENTER) SI: continua   (+) NO: cierra pedido   (-) Cancela"
                                     txtDato.Text = ""
                                     txtDato.Visible = False
@@ -216,8 +216,8 @@ Public Class formPrincipal
                         Exit Sub
                     End If
                 Else
-                    If mGeneral.oSistemaCFG.Estado = estCONSUMO And ((lblDato.Text = "Desea continuar pidiendo?")) Then
-                        lblDato.Text = "Ingrese codigo menu:"
+                    If mGeneral.oSistemaCFG.Estado = estCONSUMO And ((lblDato.Text = pedirContinuar)) Then
+                        lblDato.Text = pedirMenu
                         lblHelp.Text = "(ENTER) confirma   (-) cancela pedido"
                         txtDato.Text = ""
                         txtDato.Visible = True
@@ -234,7 +234,7 @@ Public Class formPrincipal
 
                 ' + closes the order only from these three prompts. Elsewhere in Estado 2 it is
                 ' ignored.
-                If lblDato.Text = "Desea continuar pidiendo?" Or lblDato.Text = "Llego al maximo de 5 items" Or lblDato.Text = "llego al maximo de items por ticket" Then
+                If lblDato.Text = pedirContinuar Or lblDato.Text = llegoMaximo Or lblDato.Text = llegoMaximoItems Then
                     txtDato.Text = ""
                     txtDato.Visible = False
                     lblHelp.Visible = False
@@ -346,17 +346,17 @@ sigo:
             If oMenu.idMenu < 0 Then
                 lblDato.Text = "Menu Incorrecto!!!"
             Else
-                If oMenu.controlError = "Error cantidad menu por dia" Then
-                    lblDato.Text = "Error cantidad menu por dia"
-                    lvConsumo.Items().Add("Error cantidad menu por dia")
+                If oMenu.controlError = errMenuConsumo Then
+                    lblDato.Text = errMenuConsumo
+                    lvConsumo.Items().Add(errMenuConsumo)
                 Else
-                    If oMenu.controlError = "Error horario de menu" Then
-                        lblDato.Text = "Error horario de menu"
-                        lvConsumo.Items().Add("Error horario de menu")
+                    If oMenu.controlError = errMenuHorario Then
+                        lblDato.Text = errMenuHorario
+                        lvConsumo.Items().Add(errMenuHorario)
                     Else
-                        If oMenu.controlError = "Error repite menu" Then
-                            lblDato.Text = "Error repite menu"
-                            lvConsumo.Items().Add("Error repite menu")
+                        If oMenu.controlError = errMenuDuplicado Then
+                            lblDato.Text = errMenuDuplicado
+                            lvConsumo.Items().Add(errMenuDuplicado)
                         End If
                     End If
                 End If
@@ -397,7 +397,7 @@ sigo4:
         For nI = 0 To 1200
             lblDato.Refresh()
         Next
-        lblDato.Text = "Ingrese codigo menu:"
+        lblDato.Text = pedirMenu
         txtDato.Text = ""
         txtDato.Visible = True
         txtDato.Select()
@@ -417,7 +417,7 @@ sigo2:
         For nI = 0 To 1200
             lblDato.Refresh()
         Next
-        lblDato.Text = "Ingrese cantidad:"
+        lblDato.Text = pedirCantidad
         txtDato.Text = ""
         txtDato.Visible = True
         txtDato.Select()
@@ -535,7 +535,7 @@ sigo3:
                 pCargarCarta()
                 ' Only Uru9 and Uru10 use the fingerprint reader; any other Dispositivo value uses
                 ' card entry.
-                If oSistemaCFG.Dispositivo = "Uru9" Or oSistemaCFG.Dispositivo = "Uru10" Then
+                If oSistemaCFG.Dispositivo = dUru9 Or oSistemaCFG.Dispositivo = dUru10 Then
                     lblDato.Text = "Inicializando lector de huellas... "
 
                     'PARA LECTOR URU
@@ -734,8 +734,8 @@ sigo3:
                 lblDato.Text = "Cargando huellas a memoria ...."
                 fpcHandle = fCargarBufferHuellas(disURU)
 
-                If oSistemaCFG.Dispositivo = "Uru9" Then disURU.FPEngineVersion = "9"
-                If oSistemaCFG.Dispositivo = "Uru10" Then disURU.FPEngineVersion = "10"
+                If oSistemaCFG.Dispositivo = dUru9 Then disURU.FPEngineVersion = "9"
+                If oSistemaCFG.Dispositivo = dUru10 Then disURU.FPEngineVersion = "10"
                 lblDato.Text = "Coloque el dedo en el lector"
                 lblTarea.Text = ""
 
@@ -903,7 +903,7 @@ sigo3:
 
             Next
 
-            If oSistemaCFG.Dispositivo = "Uru9" Or oSistemaCFG.Dispositivo = "Uru10" Then
+            If oSistemaCFG.Dispositivo = dUru9 Or oSistemaCFG.Dispositivo = dUru10 Then
                 lblDato.Text = "Coloque el dedo en el lector "
                 lblHelp.Text = " (+) Cambia a tarjeta"
                 lblHelp.Visible = True
@@ -1178,14 +1178,14 @@ sigo3:
                 lblHelp.Text = "(ENTER) Confirma   (-) Cancela pedido"
                 txtDato.Text = ""
                 txtDato.Select()
-                lblDato.Text = "Ingrese codigo menu:"
+                lblDato.Text = pedirMenu
                 lblDato.Refresh()
 
                 txtTarjeta.Visible = False
 
             End If
         Else
-            If oSistemaCFG.Dispositivo = "Uru9" Or oSistemaCFG.Dispositivo = "Uru10" Then
+            If oSistemaCFG.Dispositivo = dUru9 Or oSistemaCFG.Dispositivo = dUru10 Then
                 lblDato.Text = "Coloque el dedo en el lector "
                 lblTarea.Text = ""
             Else
@@ -1564,7 +1564,7 @@ sigo3:
 
                     ' SQL Server needs "is null". The other branch uses the postfix "isnull" form
                     ' accepted by PostgreSQL.
-                    If oSistemaCFG.motorCC = "MS-SQL Server" Then
+                    If oSistemaCFG.motorCC = bdSQL Then
                         ocmd.CommandText = "select *  from comedor_menu_automatico where id_reloj  = " & oSistemaCFG.IdReloj & " and fecha_baja is null order by hora_desde"
                     Else
                         ocmd.CommandText = "select *  from comedor_menu_automatico where id_reloj  = " & oSistemaCFG.IdReloj & " and fecha_baja isnull order by hora_desde"
