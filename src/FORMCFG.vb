@@ -73,7 +73,7 @@ Public Class formCFG
         bCambio = False
     End Sub
 
-    Private Sub ButtonX1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProbar.Click
+    Private Sub btnProbar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProbar.Click
         Dim oCMD As New OleDbCommand
 
         Try
@@ -117,7 +117,7 @@ Public Class formCFG
         End Try
     End Sub
 
-    Private Sub ButtonX2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGrabar.Click
+    Private Sub btnGrabar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGrabar.Click
         Try
             oSistemaCFG.motorCC = Me.cbMotor.Text
             oSistemaCFG.bdCC = Me.txtBD.Text

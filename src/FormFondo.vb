@@ -1,6 +1,6 @@
 Public Class FormFondo
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormFondo_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         lblComedor.Width = Me.Width - 100
         ' ShowDialog blocks until formPrincipal closes, and only then does the backdrop close

@@ -20,7 +20,7 @@ Public Class PruebasConfiguracion
                       fCFG.cbReloj.Text = "Comedor Planta 2"
                       fCFG.chkConsumos.Checked = True
                   End Sub)
-            pEvento(Function() fCFG, "ButtonX2_Click", EventArgs.Empty)
+            pEvento(Function() fCFG, "btnGrabar_Click", EventArgs.Empty)
             Assert.Equal(1165, fEnUI(Function() fPrincipal.Width))
             Dim aCfg() As String = IO.File.ReadAllLines(IO.Path.Combine(Kiosco.sDirectorio, "info.cfg"))
             Assert.Equal({"Reloj=Comedor Planta 2", "Dispositivo=Tarjeta", "UltimosConsumos=S"}, {aCfg(5), aCfg(6), aCfg(9)})
@@ -53,7 +53,7 @@ Public Class PruebasConfiguracion
                       fCFG.txtBD.Text = Kiosco.sBase
                       fCFG.txtClave.Text = "clave_errada"
                   End Sub)
-            pEvento(Function() fCFG, "ButtonX1_Click", EventArgs.Empty)
+            pEvento(Function() fCFG, "btnProbar_Click", EventArgs.Empty)
             Assert.Contains(oCajas, Function(s) s.StartsWith("Error de conexion: "))
             Assert.Equal(2, fEnUI(Function() fCFG.cbReloj.Items.Count))
         Finally
