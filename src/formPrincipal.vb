@@ -1878,16 +1878,13 @@ sigo3:
     End Sub
 
     Private Sub disURU_OnImageReceived(sender As Object, e As AxZKFPEngXControl.IZKFPEngXEvents_OnImageReceivedEvent) Handles disURU.OnImageReceived
-        Dim bS1 As Long = 1
-        Dim bS2 As Long = 1
-
         Dim oGrafico As Graphics = Me.lblImage.CreateGraphics()
-        Dim a As Long = oGrafico.GetHdc()
+        Dim hdc As Long = oGrafico.GetHdc()
 
         ' Draws the received image into lblImage through a device context, releases it (a Graphics
         ' whose hdc is still taken cannot be finalized), then re-arms the reader for the next finger.
         ' The hdc is passed whole: on a 64-bit runtime it does not fit in 32 bits.
-        disURU.PrintImageEllipseAt(a, CInt(bS1), CInt(bS2), 168, 210, Color.White.ToKnownColor)
+        disURU.PrintImageEllipseAt(hdc, 1, 1, 168, 210, Color.White.ToKnownColor)
         oGrafico.ReleaseHdc()
         oGrafico.Dispose()
         disURU.BeginCapture()

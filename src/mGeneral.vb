@@ -1324,7 +1324,7 @@ buscarLocal:
     Function fHoraIntStr(ByVal iHora As Integer) As String
         Dim sHora As String
 
-        sHora = Format(Val(iHora \ 60), "00") & ":" & Format(Val(iHora Mod 60), "00")
+        sHora = Format(iHora \ 60, "00") & ":" & Format(iHora Mod 60, "00")
         Return sHora
     End Function
 
